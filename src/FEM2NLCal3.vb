@@ -117,6 +117,79 @@ Public Class FEM2NLCal3
 
 #End Region
 
+#Region "面荷重による節点荷重設定"
+    '      辺の分布荷重（平面応力、平面歪み、軸対称）による節点荷重の設定
+    '      Psurf(i,1)は辺に垂直（外向き正）、Psurf(i,2)は辺に沿う（反時計回り正）単位長さ当たりの荷重
+    'input   none
+    'output  none
+    Private Sub HLoadSet()
+        Dim i, j, k, ig, NP As Integer
+        Dim b1, b2, b3, fx, fy As Double
+        Dim ns(3) As Integer
+        For i = 1 To Nsurf
+            '      辺の３節点（辺1:1-2-3、辺2:3-4-5、辺3:5-6-7、辺4:7-8-1）
+            For j = 1 To 3
+                k = 2 * KSsurf(i) - 2 + j
+                If k > 8 Then k = 1
+                ns(j) = NNelem(KEsurf(i), k)
+                XE(j) = X(ns(j)) : YE(j) = Y(ns(j))
+            Next
+            ' (b2,-b1) is the outward normal and (b1,b2) the tangent, each as long as dl/dg.
+            For ig = 1 To Ngaus
+                SideJacob(ig, b1, b2, b3)
+                fx = (Psurf(i, 1) * b2 + Psurf(i, 2) * b1) * b3
+                fy = (Psurf(i, 2) * b2 - Psurf(i, 1) * b1) * b3
+                For j = 1 To 3
+                    NP = Ndim * (Kcomp(ns(j)) - 1)
+                    Tf(NP + 1) = Tf(NP + 1) + Shape(j) * fx
+                    Tf(NP + 2) = Tf(NP + 2) + Shape(j) * fy
+                Next
+            Next
+        Next
+    End Sub
+
+    '      板の曲げの要素面圧力による節点荷重（Ｗ方向）の設定
+    'input   none
+    'output  none
+    Private Sub HLoadSetB()
+        Dim i, j, kx, ky, KG, ie, NP As Integer
+        Dim DetJ, Wt As Double
+        For i = 1 To Nsurf
+            ie = KEsurf(i)
+            For j = 1 To 8
+                XE(j) = X(NNelem(ie, j)) : YE(j) = Y(NNelem(ie, j))
+            Next
+            KG = 0
+            For kx = 1 To Ngaus
+                For ky = 1 To Ngaus
+                    KG = KG + 1
+                    ShapeFunc(PosGaus(kx), PosGaus(ky))
+                    JacobElem(ie, KG, DetJ)
+                    Wt = Psurf(i, 1) * DetJ * WeightG(kx) * WeightG(ky)
+                    For j = 1 To 8
+                        NP = Ndim * (Kcomp(NNelem(ie, j)) - 1) + 1
+                        Tf(NP) = Tf(NP) + Shape(j) * Wt
+                    Next
+                Next
+            Next
+        Next
+    End Sub
+#End Region
+
+#Region "大変形の初期ガウスポイント座標"
+    '      初期要素座標からのガウスポイント座標
+    'input   kg  ガウスポイント番号
+    'output  none
+    Private Sub GausInit(ByVal kg As Integer)
+        Dim i As Integer
+        XGI(kg) = 0 : YGI(kg) = 0
+        For i = 1 To 8
+            XGI(kg) = XGI(kg) + Shape(i) * XEI(i)
+            YGI(kg) = YGI(kg) + Shape(i) * YEI(i)
+        Next
+    End Sub
+#End Region
+
 #Region "Ｆデータによる節点荷重設定"
     '      Ｆデータによる節点荷重の設定
     '      Kcomp配列に粗密番号化済のため、その番号を活用する

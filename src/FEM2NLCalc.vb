@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Dialog that collects the FEM2D, material, optional thermal-load and report file names, checks
-''' them, then opens FEM2NLCal2.
+''' them, then opens FEM2NLCal3.
 ''' </summary>
 Public Class FEM2NLCalc
     Inherits System.Windows.Forms.Form
@@ -69,6 +69,7 @@ Public Class FEM2NLCalc
         Try
             DfileInput2U(Fmat)
         Catch ex As Exception
+            ierr = -1
             FileClose(Te)
         End Try
         If (ierr < 0) Then
@@ -123,7 +124,7 @@ Public Class FEM2NLCalc
         DataCheck(0, iw)
         If (iw = 0) Then
             CalcRes = ""
-            Dim form As New FEM2NLCal2
+            Dim form As New FEM2NLCal3
             form.Show()
         End If
         Me.Close()

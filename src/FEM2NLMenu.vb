@@ -1,23 +1,6 @@
 Public Class FEM2NLMenu
 
     ''' <summary>
-    ''' The lines are read from abuf(1) to abuf(num), and num 0 gives an empty message. A kind above
-    ''' 0 adds the notice that checking was stopped.
-    ''' </summary>
-    Private Sub ErrorDisp(ByVal kind As Integer, ByVal num As Integer, ByRef abuf() As String)
-        Dim i As Integer, crlf As String, buf As String
-
-        crlf = vbCrLf
-        buf = ""
-        For i = 1 To num
-            buf = buf & abuf(i) & crlf
-        Next
-        If kind > 0 Then buf = buf + "データチェックを打切りました！！"
-        MsgBox(buf, 0, "データエラー")
-
-    End Sub
-
-    ''' <summary>
     ''' Recent-file entry i is opened in the load dialog with Fmat already set to that path; i runs
     ''' from 1 to 6, matching the menu items.
     ''' </summary>

@@ -1,0 +1,3 @@
+Public Class FEM2NLDat6
+    Inherits System.Windows.Forms.Form
+End Class

@@ -1,0 +1,3 @@
+Public Class FEM2NLPost
+    Inherits System.Windows.Forms.Form
+End Class

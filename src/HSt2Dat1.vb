@@ -1,0 +1,3 @@
+Public Class HSt2Dat1
+    Inherits System.Windows.Forms.Form
+End Class

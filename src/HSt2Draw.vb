@@ -1,0 +1,3 @@
+Public Class HSt2Draw
+    Inherits System.Windows.Forms.Form
+End Class

@@ -1,0 +1,3 @@
+Public Class Hst2Dat6
+    Inherits System.Windows.Forms.Form
+End Class

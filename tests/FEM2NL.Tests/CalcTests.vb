@@ -1,0 +1,113 @@
+Public Class CalcTests
+    Private ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+
+    Public Sub New()
+        Directory.CreateDirectory(Dir)
+    End Sub
+
+    ''' <summary>Opens 計算 from the menu, fills the dialog, presses 設定 and returns the report name.</summary>
+    Friend Shared Function RunCalc(ByVal fstr As String, ByVal fmt As String, Optional ByVal fhs As String = Nothing) As String
+        Dim m As New FEM2NLMenu : m.Show()
+        KindHSt = 0 : Fstruct = fstr
+        m.menuCal0.PerformClick()
+        Dim c = Application.OpenForms.OfType(Of FEM2NLCalc)().Single()
+        If fhs IsNot Nothing Then c.RadioButton2.PerformClick() : c.TextBox3.Text = fhs
+        c.TextBox1.Text = fstr : c.TextBox6.Text = fmt
+        c.Button1.PerformClick()
+        Return c.TextBox2.Text
+    End Function
+
+    ''' <summary>Plane-stress bar 100 x 10 (E 200000, ν 0.3, t 1), x fixed at x = 0, edge tension p at x = 100.</summary>
+    Private Function Bar(ByVal p As Double) As String
+        Dim f = Path.Combine(Dir, "bar.dat")
+        Dim s As New List(Of String) From {"bar", "1, 23, 4, 1"}
+        For k = 1 To 23
+            Dim j = If(k <= 9, 0, If(k <= 14, 1, 2)), i = If(j = 1, 2 * (k - 10), (k - 1 - 9 * j \ 2 - 5 * (j \ 2)) Mod 9)
+            s.Add(k & ", " & 12.5 * i & ", " & 5 * j)
+        Next
+        For e = 1 To 4
+            Dim a = 2 * e - 1
+            s.Add(e & ", " & a & ", " & a + 1 & ", " & a + 2 & ", " & 10 + e & ", " & a + 16 & ", " & a + 15 & ", " & a + 14 & ", " & 9 + e & ", 1")
+        Next
+        s.AddRange({"1, 200000, 0.3, 1, 0", "3", "1, 1, 1, 0, 0", "10, 1, 0, 0, 0", "15, 1, 0, 0, 0", "0", "0", "0", "0", "1", "4, 2, " & p & ", 0", "0, 0, 0, 0", "0, 0"})
+        File.WriteAllLines(f, s)
+        Return f
+    End Function
+
+    Private Function Column(ByVal rep As String, ByVal head As String, ByVal col As Integer) As Double()
+        Dim w = File.ReadAllLines(rep).SkipWhile(Function(l) Not l.StartsWith(head)).Skip(2).TakeWhile(Function(l) Not l.StartsWith("---"))
+        Return w.Select(Function(l) Val(l.Split(","c)(col))).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub BarGivesTheClosedFormLinearAndSecantResults()
+        Dim mat = Path.Combine(Dir, "m.dat")
+        RunUi(Sub()
+                  File.WriteAllLines(mat, {"linear", "1, 1, 0.001, 0", "1, 0"})
+                  Dim rep = RunCalc(Bar(100), mat)
+                  Assert.Equal(100 * 100 / 200000, Column(rep, "＊＊ 変位等の出力", 1).Max(), 5)
+                  Assert.All(Column(rep, "＊＊ 節点応力の出力", 1), Sub(v) Assert.Equal(100, v, 2))
+              End Sub)
+        ' Bilinear curve: 200000 up to 0.0005, then 50000. Each pass takes the secant modulus at the
+        ' equivalent strain (2/3)·εx·√(1+ν+ν²) of the previous one.
+        RunUi(Sub()
+                  File.WriteAllLines(mat, {"bilinear", "1, 50, 0.0001, 0", "1, 2, 0.0005, 100, 0.0105, 600"})
+                  Dim rep = RunCalc(Bar(150), mat)
+                  Dim n = CInt(Val(File.ReadAllLines(rep).First(Function(l) l.StartsWith("収束計算回数")).Split(","c)(1)))
+                  Dim ex = 150 / 200000.0, c = 2 / 3 * Math.Sqrt(1.3 + 0.09)
+                  For k = 2 To n
+                      Dim eq = c * ex
+                      ex = 150 / ((100 + 50000 * (eq - 0.0005)) / eq)
+                  Next
+                  Assert.True(n > 3)
+                  Assert.Equal(ex * 100, Column(rep, "＊＊ 変位等の出力", 1).Max(), 4)
+                  Assert.All(Column(rep, "＊＊ 節点応力の出力", 1), Sub(v) Assert.Equal(150, v, 1))
+              End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub EveryStubRunsToAFullReport()
+        For Each s In {"plane", "strain", "plate", "axi"}
+            RunUi(Sub()
+                      Dim rep = RunCalc(StubPath(s & ".dat"), StubPath("mat.dat"))
+                      Assert.StartsWith("計算確認|計算が終了しました。", Messages.Single())
+                      Dim txt = File.ReadAllText(rep)
+                      File.Delete(rep)
+                      For Each h In {"＊＊ 変位等の出力 ＊＊", "＊＊ 節点応力の出力 ＊＊", "＊＊ 拘束節点の反力 ＊＊", "＜最大値データ＞", "END"}
+                          Assert.Contains(h, txt)
+                      Next
+                  End Sub)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ThermalRunUsesTheThermalFile()
+        Dim plain = "", hot = ""
+        RunUi(Sub() plain = RunCalc(StubPath("axi.dat"), StubPath("mat.dat")))
+        RunUi(Sub() hot = RunCalc(StubPath("axi.dat"), StubPath("mat.dat"), StubPath("axiH.dat")))
+        Assert.Contains("熱応力条件データ（手書き）厚肉円筒の半径方向温度勾配", File.ReadAllText(hot))
+        Assert.NotEqual(Column(plain, "＊＊ 節点応力の出力", 3), Column(hot, "＊＊ 節点応力の出力", 3))
+        File.Delete(plain) : File.Delete(hot)
+    End Sub
+
+    <Fact>
+    Public Sub BadDataIsReportedAndNotRun()
+        Dim bad = Path.Combine(Dir, "bad.dat"), two = Path.Combine(Dir, "two.dat"), fem = Path.Combine(Dir, "f.dat")
+        File.WriteAllText(bad, "title" & vbLf & "x, y" & vbLf)
+        File.WriteAllLines(two, {"two", "2, 1, 0.001, 0", "1, 0", "2, 0"})
+        File.WriteAllText(fem, File.ReadAllText(StubPath("plane.dat")).Replace("4, 2, 100, 0", "9, 2, 100, 0").Replace("1, 200000, 0.3, 1,", "1, 0, 0.3, 1,"))
+        Dim cases = {({Path.Combine(Dir, "none.dat"), StubPath("mat.dat"), Nothing}, "オープンエラー|FEM2Dファイルが開けません！"),
+                     ({StubPath("plane.dat"), bad, Nothing}, "ファイルエラー|材料データファイルを読み込めません！"),
+                     ({StubPath("plane.dat"), two, Nothing}, "入力エラー|FEM2Dファイルと材料ファイルで材料データ数が違います！"),
+                     ({StubPath("plane.dat"), StubPath("mat.dat"), StubPath("axiH.dat")}, "ファイルエラー|熱応力条件ファイルのFEM2Dファイルが違います！"),
+                     ({StubPath("plate.dat"), StubPath("mat.dat"), StubPath("axiH.dat")}, "ファイルエラー|板の曲げでは熱応力解析はできません！"),
+                     ({fem, StubPath("mat.dat"), Nothing}, "データエラー|面荷重の要素番号 9が範囲外" & vbCrLf & "材料 1のヤング係数が0以下" & vbCrLf)}
+        For Each c In cases
+            RunUi(Sub()
+                      Dim rep = RunCalc(c.Item1(0), c.Item1(1), c.Item1(2))
+                      Assert.Equal(c.Item2, Messages.Single())
+                      Assert.False(File.Exists(rep))
+                  End Sub)
+        Next
+    End Sub
+End Class

@@ -229,8 +229,9 @@ Module FEM2NLModule
         Dim txt As String
         Using sw As New System.IO.StreamWriter(fname)
             sw.WriteLine(TitleM)
-            sw.WriteLine(LineTxt(Nmat, NKmax, EpsCalc, KindDPL))
-            For i = 1 To Nmat
+            ' The count comes from the curves, since a FEM2D file read later also sets Nmat.
+            sw.WriteLine(LineTxt(UBound(Ncurve), NKmax, EpsCalc, KindDPL))
+            For i = 1 To UBound(Ncurve)
                 txt = LineTxt(i, Ncurve(i))
                 For j = 1 To Ncurve(i)
                     txt = txt & ", " & LineTxt(EpsCurve(i, j), SigCurve(i, j))

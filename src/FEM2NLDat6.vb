@@ -35,18 +35,10 @@ Public Class FEM2NLDat6
         ierr = 0
         If (InOut = 0) Then
             '******** Material data file read *********
-            ' The current data is kept, so a file that fails half way does not leave it mixed.
-            Dim t As String = TitleM
-            Dim n1 As Integer = Nmat, n2 As Integer = NKmax, n3 As Integer = KindDPL
-            Dim e1 As Single = EpsCalc
-            Dim nc() As Integer = Ncurve
-            Dim ec(,) As Single = EpsCurve, sc(,) As Single = SigCurve
             Try
                 DfileInput2U(fname)
             Catch ex As Exception
                 ierr = -1
-                TitleM = t : Nmat = n1 : NKmax = n2 : KindDPL = n3 : EpsCalc = e1
-                Ncurve = nc : EpsCurve = ec : SigCurve = sc
             End Try
             If (ierr < 0) Then
                 MsgBox("材料データファイルを読み込めません！", , "ファイルエラー")

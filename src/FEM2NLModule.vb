@@ -197,18 +197,21 @@ Module FEM2NLModule
     'input   fname  ファイル名
     'output  none（読めない場合は例外）
     Public Sub DfileInput2U(ByVal fname As String)
-        Dim i, j, km, nmax As Integer
+        Dim i, j, km, nm, nmax As Integer
         Dim v() As Double
+        Dim t As String
+        ' Shared values change only once the whole file has been read.
         Using sr As New System.IO.StreamReader(fname)
-            TitleM = sr.ReadLine()
+            t = sr.ReadLine()
             v = LineVal(sr)
-            Nmat = v(1) : NKmax = v(2) : EpsCalc = v(3) : KindDPL = v(4)
-            Dim w(Nmat)() As Double
+            nm = v(1)
+            Dim w(nm)() As Double
             nmax = 0
-            For i = 1 To Nmat
+            For i = 1 To nm
                 w(i) = LineVal(sr)
                 If w(i)(2) > nmax Then nmax = w(i)(2)
             Next
+            TitleM = t : Nmat = nm : NKmax = v(2) : EpsCalc = v(3) : KindDPL = v(4)
             ReDim Ncurve(Nmat), EpsCurve(Nmat, nmax), SigCurve(Nmat, nmax)
             For i = 1 To Nmat
                 km = w(i)(1)
@@ -248,19 +251,22 @@ Module FEM2NLModule
     '       k  呼び出し区分（常に1）
     'output  none（読めない場合は例外）
     Public Sub HFileInputU(ByVal fname As String, ByVal k As Integer)
-        Dim i, nm, nt As Integer
+        Dim i, kt, nm, nt As Integer
         Dim v() As Double
-        Dim buf As String
+        Dim buf, th As String
+        ' Fstruct is set as soon as it is read, so a caller can compare it even when a later line
+        ' fails; the other shared values change only once the whole file has been read.
         Using sr As New System.IO.StreamReader(fname)
-            TitleH = sr.ReadLine()
+            th = sr.ReadLine()
             buf = Trim(sr.ReadLine())
             ' A bare name is taken from the folder of the thermal file.
             If Not System.IO.Path.IsPathRooted(buf) Then
                 buf = System.IO.Path.GetFullPath(System.IO.Path.Combine( _
                     System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(fname)), buf))
             End If
+            Fstruct = buf
             v = LineVal(sr)
-            KindTemp = v(1) : nm = v(2) : nt = v(3)
+            kt = v(1) : nm = v(2) : nt = v(3)
             Dim a(nm), t(nt), ti(nt) As Single
             For i = 1 To nm
                 v = LineVal(sr)
@@ -270,7 +276,7 @@ Module FEM2NLModule
                 v = LineVal(sr)
                 t(v(1)) = v(2) : ti(v(1)) = v(3)
             Next
-            Fstruct = buf
+            TitleH = th : KindTemp = kt
             Alpha = a : Temp = t : TempInit = ti
         End Using
     End Sub

@@ -27,8 +27,7 @@ Public Class Hst2Dat6
     ''' A failure leaves the dialog open so the user can correct the name.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim fname, fy2, tw As String
-        Dim kw As Integer
+        Dim fname, fy2 As String
         fname = TextBox1.Text
         fy2 = ""
         If (InOut = 0) Then
@@ -37,12 +36,9 @@ Public Class Hst2Dat6
                 MsgBox("熱応力条件ファイルが見つかりません！", , "オープンエラー")
                 Exit Sub
             End If
-            ' The reader sets TitleH and KindTemp before it can fail, so they are put back then.
-            tw = TitleH : kw = KindTemp
             Try
                 HFileInputU(fname, 1)
             Catch ex As Exception
-                TitleH = tw : KindTemp = kw
                 MsgBox("熱応力条件ファイルを読み込めません！", , "ファイルエラー")
                 Exit Sub
             End Try

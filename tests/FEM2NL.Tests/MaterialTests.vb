@@ -1,23 +1,17 @@
 Public Class MaterialTests
     Implements IDisposable
     Private ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
-    Private ReadOnly Keep As New Dictionary(Of String, String)
+    Private ReadOnly Keep As Dictionary(Of String, String) = KeepAppFiles("FEM2NLUseA.dat", "FEM2NLopt.dat", "FEM2NLtmp.dat")
     Private ReadOnly Mat As String = Path.Combine(Dir, "mat.dat")
 
     Public Sub New()
         Directory.CreateDirectory(Dir)
         File.Copy(StubPath("mat.dat"), Mat)
         File.Copy(StubPath("plane.dat"), Path.Combine(Dir, "plane.dat"))
-        For Each n In {"FEM2NLUseA.dat", "FEM2NLopt.dat", "FEM2NLtmp.dat"}
-            Dim p = Path.Combine(Application.StartupPath, n)
-            Keep(p) = If(File.Exists(p), File.ReadAllText(p), Nothing)
-        Next
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each k In Keep
-            If k.Value Is Nothing Then File.Delete(k.Key) Else File.WriteAllText(k.Key, k.Value)
-        Next
+        RestoreAppFiles(Keep)
         Directory.Delete(Dir, True)
         KdataChange = 0
     End Sub

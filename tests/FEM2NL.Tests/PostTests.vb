@@ -11,17 +11,9 @@ Public Class PostReports
 
     Private Function Make(ByVal nm As String) As String
         Dim rep As String = ""
-        RunUi(Sub()
-                  Dim f = Path.Combine(Dir, nm)
-                  File.Copy(StubPath(nm), f)
-                  KindHSt = 0 : Fstruct = f
-                  Dim m As New FEM2NLMenu : m.Show()
-                  m.menuCal0.PerformClick()
-                  Dim c = Application.OpenForms.OfType(Of FEM2NLCalc)().Single()
-                  c.TextBox1.Text = f : c.TextBox6.Text = StubPath("mat.dat")
-                  rep = c.TextBox2.Text
-                  c.Button1.PerformClick()
-              End Sub)
+        Dim f = Path.Combine(Dir, nm)
+        File.Copy(StubPath(nm), f)
+        RunUi(Sub() rep = CalcTests.RunCalc(f, StubPath("mat.dat")))
         Return rep
     End Function
 

@@ -1,22 +1,15 @@
 Public Class ThermalTests
     Implements IDisposable
     Private ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
-    Private ReadOnly Kept As New Dictionary(Of String, String)
+    Private ReadOnly Kept As Dictionary(Of String, String) = KeepAppFiles("FEM2NLUseH.dat", "FEM2NLopt.dat", "FEM2NLtmp.dat")
 
     Public Sub New()
         Directory.CreateDirectory(Dir)
-        For Each n In {"FEM2NLUseH.dat", "FEM2NLopt.dat", "FEM2NLtmp.dat"}
-            Dim p = Path.Combine(Application.StartupPath, n)
-            Kept(p) = If(File.Exists(p), File.ReadAllText(p), Nothing)
-            File.Delete(p)
-        Next
         KdataChangeH = 0
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each kv In Kept
-            If kv.Value Is Nothing Then File.Delete(kv.Key) Else File.WriteAllText(kv.Key, kv.Value)
-        Next
+        RestoreAppFiles(Kept)
         Directory.Delete(Dir, True)
         KdataChangeH = 0
     End Sub

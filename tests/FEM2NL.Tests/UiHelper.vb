@@ -73,4 +73,21 @@ Public Module UiHelper
         Loop
         Return Path.Combine(d.FullName, "stubs", "FEM2D", name)
     End Function
+
+    ''' <summary>Sets aside the named files of the program's folder; RestoreAppFiles puts them back.</summary>
+    Public Function KeepAppFiles(ByVal ParamArray names() As String) As Dictionary(Of String, String)
+        Dim kept As New Dictionary(Of String, String)
+        For Each n In names
+            Dim p = Path.Combine(Application.StartupPath, n)
+            kept(p) = If(File.Exists(p), File.ReadAllText(p), Nothing)
+            File.Delete(p)
+        Next
+        Return kept
+    End Function
+
+    Public Sub RestoreAppFiles(ByVal kept As Dictionary(Of String, String))
+        For Each kv In kept
+            If kv.Value Is Nothing Then File.Delete(kv.Key) Else File.WriteAllText(kv.Key, kv.Value)
+        Next
+    End Sub
 End Module

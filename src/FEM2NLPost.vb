@@ -60,7 +60,7 @@ Public Class FEM2NLPost
         TextBox4.Visible = (KindPost = 3)
         TextBox5.Visible = (KindPost = 4)
         PictureBox1.Visible = (KindPost < 3)
-        If KindPost = 3 Then Me.ClientSize = New System.Drawing.Size(760, 152)
+        If KindPost = 3 Then Me.ClientSize = New System.Drawing.Size(Me.ClientSize.Width, TextBox4.Bottom + 12)
     End Sub
 
     ''' <summary>

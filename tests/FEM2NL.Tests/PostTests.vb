@@ -30,13 +30,17 @@ Public Class PostTests
         Me.R = r
     End Sub
 
-    '      Opens FEM2NLPost through the menu item of the job, on the report rep, and presses 設定.
+    '      Opens FEM2NLPost through the menu item of the job, on the report rep, checks that the window holds
+    '      every control it shows, and presses 設定.
     Private Function Post(ByVal item As Integer, ByVal rep As String) As FEM2NLPost
         Dim m As New FEM2NLMenu : m.Show()
         Fy = rep
         Dim items = {m.menuContour, m.menuDisp, m.MenuPostM, m.MenuPostKD}
         items(item - 1).PerformClick()
         Dim p = Application.OpenForms.OfType(Of FEM2NLPost)().Single()
+        For Each c As Control In p.Controls
+            If c.Visible Then Assert.True(p.ClientRectangle.Contains(c.Bounds), c.Name)
+        Next
         p.Button1.PerformClick()
         Return p
     End Function

@@ -89,6 +89,7 @@ Public Class FEM2NLCal3
                 MsgBox("座標位置荷重の座標が構造外にあります！", MsgBoxStyle.OkOnly, _
                     "データエラー")
                 Me.Close()  '計算中止
+                Exit Sub
             End If
             For j = 1 To 8
                 XE(j) = X(NNelem(KE, j))
@@ -2985,11 +2986,13 @@ Public Class FEM2NLCal3
         ' deformation, from coordinates moved by the previous displacements in Tfx, until
         ' successive displacement vectors agree.
         For KX = 1 To NKmax
+            '      荷重設定
+            LoadSet()
+            If Me.IsDisposed Then SwK.Close() : g.Dispose() : Exit Sub '計算中止
+            ' After LoadSet, whose nodal forces replace what Tf holds at their degrees of freedom.
             If KindHSt > 0 Then
                 InitStrain()
             End If
-            '      荷重設定
-            LoadSet()
             '   節点力が内力に対して収束するまでの計算
             '      計算時間定義
             txt = "要素計算中   "

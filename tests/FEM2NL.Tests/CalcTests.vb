@@ -91,22 +91,52 @@ Public Class CalcTests
     End Sub
 
     <Fact>
+    Public Sub LoadedColumnKeepsItsThermalExpansion()
+        ' Column 10 x 50 (E 70000, ν 0.33, t 2) under 1400 on its top nodes (σy 70), heated by 100 (α 1e-5).
+        Dim fem = Path.Combine(Dir, "col.dat"), mat = Path.Combine(Dir, "m.dat"), hst = Path.Combine(Dir, "colH.dat")
+        File.WriteAllLines(fem, {"column", "1, 13, 2, 1", "1, 0, 0", "2, 5, 0", "3, 10, 0", "4, 0, 12.5", "5, 10, 12.5", "6, 0, 25", "7, 5, 25",
+                                 "8, 10, 25", "9, 0, 37.5", "10, 10, 37.5", "11, 0, 50", "12, 5, 50", "13, 10, 50", "1, 1, 2, 3, 5, 8, 7, 6, 4, 1",
+                                 "2, 6, 7, 8, 10, 13, 12, 11, 9, 1", "1, 70000, 0.33, 2, 0", "3", "1, 1, 1, 0, 0", "2, 0, 1, 0, 0", "3, 0, 1, 0, 0",
+                                 "0", "0", "3", "11, 0, 233.333333", "12, 0, 933.333333", "13, 0, 233.333333", "0", "0", "0, 0, 0, 0", "0, 0"})
+        File.WriteAllLines(mat, {"linear", "1, 20, 0.001, 0", "1, 0"})
+        File.WriteAllLines(hst, {"heated", "col.dat", "1, 1, 1", "1, 1E-05", "1, 120, 20"})
+        RunUi(Sub()
+                  Dim rep = RunCalc(fem, mat, hst)
+                  Dim dx = Column(rep, "＊＊ 変位等の出力", 1), dy = Column(rep, "＊＊ 変位等の出力", 2)
+                  For Each n In {11, 12, 13}
+                      Assert.Equal((70 / 70000 + 0.001) * 50, dy(n - 1), 5)
+                  Next
+                  For Each n In {3, 5, 8, 10, 13}
+                      Assert.Equal((-0.33 * 70 / 70000 + 0.001) * 10, dx(n - 1), 5)
+                  Next
+                  Assert.All(Column(rep, "＊＊ 節点応力の出力", 1), Sub(v) Assert.Equal(0, v, 2))
+                  Assert.All(Column(rep, "＊＊ 節点応力の出力", 2), Sub(v) Assert.Equal(70, v, 2))
+              End Sub)
+    End Sub
+
+    <Fact>
     Public Sub BadDataIsReportedAndNotRun()
-        Dim bad = Path.Combine(Dir, "bad.dat"), two = Path.Combine(Dir, "two.dat"), fem = Path.Combine(Dir, "f.dat")
+        Dim bad = Path.Combine(Dir, "bad.dat"), two = Path.Combine(Dir, "two.dat"), fem = Path.Combine(Dir, "f.dat"), far = Path.Combine(Dir, "far.dat")
         File.WriteAllText(bad, "title" & vbLf & "x, y" & vbLf)
         File.WriteAllLines(two, {"two", "2, 1, 0.001, 0", "1, 0", "2, 0"})
         File.WriteAllText(fem, File.ReadAllText(StubPath("plane.dat")).Replace("4, 2, 100, 0", "9, 2, 100, 0").Replace("1, 200000, 0.3, 1,", "1, 0, 0.3, 1,"))
+        File.WriteAllText(far, File.ReadAllText(StubPath("strain.dat")).Replace("10, 10, 0, -2000", "30, 10, 0, -2000"))
         Dim cases = {({Path.Combine(Dir, "none.dat"), StubPath("mat.dat"), Nothing}, "オープンエラー|FEM2Dファイルが開けません！"),
                      ({StubPath("plane.dat"), bad, Nothing}, "ファイルエラー|材料データファイルを読み込めません！"),
                      ({StubPath("plane.dat"), two, Nothing}, "入力エラー|FEM2Dファイルと材料ファイルで材料データ数が違います！"),
                      ({StubPath("plane.dat"), StubPath("mat.dat"), StubPath("axiH.dat")}, "ファイルエラー|熱応力条件ファイルのFEM2Dファイルが違います！"),
                      ({StubPath("plate.dat"), StubPath("mat.dat"), StubPath("axiH.dat")}, "ファイルエラー|板の曲げでは熱応力解析はできません！"),
-                     ({fem, StubPath("mat.dat"), Nothing}, "データエラー|面荷重の要素番号 9が範囲外" & vbCrLf & "材料 1のヤング係数が0以下" & vbCrLf)}
+                     ({fem, StubPath("mat.dat"), Nothing}, "データエラー|面荷重の要素番号 9が範囲外" & vbCrLf & "材料 1のヤング係数が0以下" & vbCrLf),
+                     ({far, StubPath("mat.dat"), Nothing}, "データエラー|座標位置荷重の座標が構造外にあります！")}
         For Each c In cases
             RunUi(Sub()
                       Dim rep = RunCalc(c.Item1(0), c.Item1(1), c.Item1(2))
                       Assert.Equal(c.Item2, Messages.Single())
-                      Assert.False(File.Exists(rep))
+                      ' Only the stopped run leaves a report: its header, written out on closing, without END.
+                      Assert.Equal(c.Item1(0) = far, File.Exists(rep))
+                      If File.Exists(rep) Then Assert.StartsWith("＜＜２Ｄ非線形弾性解析の計算結果＞＞", File.ReadAllText(rep)) : Assert.DoesNotContain("END", File.ReadAllText(rep))
+                      Assert.Single(Application.OpenForms.OfType(Of FEM2NLMenu)())
+                      Assert.All(Application.OpenForms.OfType(Of FEM2NLCal3)(), Sub(f) Assert.True(f.IsDisposed))
                   End Sub)
         Next
     End Sub

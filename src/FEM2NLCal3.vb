@@ -999,8 +999,9 @@ Public Class FEM2NLCal3
         Next
         '      見つからない場合は許容誤差を考慮して再探索
         If ke = 0 Then
-            ' The second pass accepts areas down to -tol, so points on or just outside an edge
-            ' still find an element; ke stays 0 if none does.
+            ' The second pass accepts areas down to -tol, a tenth of the element's triangle on nodes
+            ' 1, 2 and the centroid, so points on or just outside an edge still find an element; ke
+            ' stays 0 if none does.
             For i = 1 To Nelem
                 xs = 0 : ys = 0
                 For e1 = 1 To 8
@@ -1010,7 +1011,7 @@ Public Class FEM2NLCal3
                     ys = ys + YE(e1)
                 Next
                 xs = xs / 8 : ys = ys / 8
-                AreaCalc(area, x1, y1, x2, y2, xs, ys)
+                AreaCalc(area, XE(1), YE(1), XE(2), YE(2), xs, ys)
                 tol = 0.1 * area
                 px(3) = xs : py(3) = ys
                 For e1 = 1 To 8
@@ -1793,8 +1794,9 @@ Public Class FEM2NLCal3
         TimConv(tim, rsec)
         txt = "残り " & tim
         g.Clear(System.Drawing.Color.White)
-        g.DrawString(txt, New System.Drawing.Font("ＭＳ ゴシック", 9), System.Drawing.Brushes.Black, 1, 1)
-        g.Dispose()
+        Dim f As New System.Drawing.Font("ＭＳ ゴシック", 9)
+        g.DrawString(txt, f, System.Drawing.Brushes.Black, 1, 1)
+        g.Dispose() : f.Dispose()
     End Sub
 #End Region
 
@@ -2518,7 +2520,7 @@ Public Class FEM2NLCal3
             End If
         Next
         '      計算表示
-        g.Dispose()
+        g.Dispose() : f.Dispose() : br.Dispose()
     End Sub
 #End Region
 
@@ -2582,7 +2584,7 @@ Public Class FEM2NLCal3
             Next
             Tf(i) = Tf(i) - aval
         Next
-        g.Dispose()
+        g.Dispose() : f.Dispose() : br.Dispose()
     End Sub
 #End Region
 
@@ -2844,9 +2846,9 @@ Public Class FEM2NLCal3
         End If
         SwK.WriteLine(txt)
         '      最大最小応力位置用データ作成
-        If ip = 1 Then
+        If KStMax(1) = 0 Then
             ' σmax tracks the largest signed value, σmin the smallest, and the rest the largest
-            ' absolute value; the angle is not tracked. Node 1 seeds every entry.
+            ' absolute value; the angle is not tracked. The first node printed seeds every entry.
             For i = 1 To NST + 4
                 StMax(i) = Sarata(i)
                 KStMax(i) = ip
@@ -2988,7 +2990,7 @@ Public Class FEM2NLCal3
         For KX = 1 To NKmax
             '      荷重設定
             LoadSet()
-            If Me.IsDisposed Then SwK.Close() : g.Dispose() : Exit Sub '計算中止
+            If Me.IsDisposed Then SwK.Close() : g.Dispose() : f.Dispose() : br.Dispose() : Exit Sub '計算中止
             ' After LoadSet, whose nodal forces replace what Tf holds at their degrees of freedom.
             If KindHSt > 0 Then
                 InitStrain()
@@ -3130,7 +3132,7 @@ Public Class FEM2NLCal3
             msg = msg & vbCrLf & CalcRes
             MsgBox(msg, MsgBoxStyle.OkOnly, "計算確認")
         End If
-        g.Dispose()
+        g.Dispose() : f.Dispose() : br.Dispose()
         Me.Close()  '計算中止
     End Sub
 #End Region

@@ -115,6 +115,42 @@ Public Class CalcTests
     End Sub
 
     <Fact>
+    Public Sub LoadJustOffTheTopEdgeGoesToItsElement()
+        ' strain.dat's coordinate load moved to (7.5, 10) on the top edge, and to 0.01 above it.
+        Dim dy As New List(Of Double())
+        For Each top In {"10", "10.01"}
+            Dim f = Path.Combine(Dir, "edge.dat")
+            File.WriteAllText(f, File.ReadAllText(StubPath("strain.dat")).Replace("10, 10, 0, -2000", "7.5, " & top & ", 0, -2000"))
+            RunUi(Sub()
+                      Dim rep = RunCalc(f, StubPath("mat.dat"))
+                      Assert.StartsWith("計算確認|計算が終了しました。", Messages.Single())
+                      dy.Add(Column(rep, "＊＊ 変位等の出力", 2))
+                  End Sub)
+        Next
+        Assert.Equal(dy(0)(9), dy(1)(9), 4)
+    End Sub
+
+    <Fact>
+    Public Sub MaximaCoverEveryMaterialBlock()
+        ' strain.dat with its two elements as materials 2 and 1, so node 1 is printed in the second block.
+        Dim fem = Path.Combine(Dir, "mats.dat"), mat = Path.Combine(Dir, "m2.dat")
+        File.WriteAllText(fem, File.ReadAllText(StubPath("strain.dat")).Replace("2, 13, 2, 1", "2, 13, 2, 2").Replace("6, 1" & vbLf, "6, 2" & vbLf) _
+                          .Replace("1, 200000, 0.3, 1, 7.85e-05", "1, 200000, 0.3, 1, 7.85e-05" & vbLf & "2, 200000, 0.3, 1, 7.85e-05"))
+        File.WriteAllLines(mat, {"two", "2, 1, 0.001, 0", "1, 0", "2, 0"})
+        RunUi(Sub()
+                  Dim txt = File.ReadAllLines(RunCalc(fem, mat))
+                  Dim rows = txt.SkipWhile(Function(l) Not l.StartsWith("＊＊ 節点応力の出力")).TakeWhile(Function(l) Not l.StartsWith("＊＊ 拘束節点の反力")) _
+                                .Where(Function(l) Char.IsDigit(l.Trim()(0))).Select(Function(l) l.Split(","c).Select(Function(v) Val(v)).ToArray()).ToArray()
+                  Dim maxima = txt.SkipWhile(Function(l) Not l.StartsWith("＜最大値データ＞")).Where(Function(l) l.StartsWith("σ") OrElse l.StartsWith("τ")).ToArray()
+                  Assert.Equal(8, maxima.Length)
+                  For i = 1 To 8
+                      Dim k = i, v = rows.Select(Function(r) r(k)), m = Val(maxima(i - 1).Split(","c)(1))
+                      Assert.Equal(If(i = 6, v.Min(), If(i = 5, v.Max(), v.OrderBy(Function(a) -Math.Abs(a)).First())), m, 2)
+                  Next
+              End Sub)
+    End Sub
+
+    <Fact>
     Public Sub BadDataIsReportedAndNotRun()
         Dim bad = Path.Combine(Dir, "bad.dat"), two = Path.Combine(Dir, "two.dat"), fem = Path.Combine(Dir, "f.dat"), far = Path.Combine(Dir, "far.dat")
         File.WriteAllText(bad, "title" & vbLf & "x, y" & vbLf)

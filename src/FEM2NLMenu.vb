@@ -140,20 +140,20 @@ Public Class FEM2NLMenu
     End Sub
 
   ''' <summary>
-  ''' DataStoreCheck fills i, which starts at 0; only 7 cancels the action, and any other value goes
+  ''' DataStoreCheck fills i, which starts at 0; only No cancels the action, and any other value goes
   ''' on to open the form.
   ''' </summary>
   Private Sub menuCal0_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuCal0.Click
     Dim i As Integer
     DataStoreCheck(i)
-    If i = 7 Then Exit Sub
+    If i = MsgBoxResult.No Then Exit Sub
     Dim f As New FEM2NLCalc : f.Show()       ' 計算
   End Sub
 
   Private Sub menuContour_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuContour.Click
     Dim i As Integer
     DataStoreCheck(i)
-    If i = 7 Then Exit Sub
+    If i = MsgBoxResult.No Then Exit Sub
     ' KindPost selects the FEM2NLPost view: 1 contour, 2 displacement, 3 rounded values, 4 key
     ' values.
     KindPost = 1
@@ -163,7 +163,7 @@ Public Class FEM2NLMenu
   Private Sub menuDisp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuDisp.Click
     Dim i As Integer
     DataStoreCheck(i)
-    If i = 7 Then Exit Sub
+    If i = MsgBoxResult.No Then Exit Sub
     KindPost = 2
     Dim f As New FEM2NLPost : f.Show()       ' 後処理
   End Sub
@@ -171,7 +171,7 @@ Public Class FEM2NLMenu
   Private Sub MenuPostM_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPostM.Click
     Dim i As Integer
     DataStoreCheck(i)
-    If i = 7 Then Exit Sub
+    If i = MsgBoxResult.No Then Exit Sub
     KindPost = 3
     Dim f As New FEM2NLPost : f.Show()       ' 後処理
   End Sub
@@ -179,7 +179,7 @@ Public Class FEM2NLMenu
   Private Sub MenuPostKD_Click(sender As Object, e As EventArgs) Handles MenuPostKD.Click
         Dim i As Integer
         DataStoreCheck(i)
-        If i = 7 Then Exit Sub
+        If i = MsgBoxResult.No Then Exit Sub
         KindPost = 4
         Dim f As New FEM2NLPost : f.Show()       ' 後処理
     End Sub
@@ -187,16 +187,16 @@ Public Class FEM2NLMenu
     Private Sub menuEnd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuEnd.Click
         Dim i As Integer
         If KdataChange > 0 Then
-            ' Style 4 shows Yes/No buttons, and MsgBox returns 6 for Yes. Any other answer leaves
-            ' the program running, so unsaved data is never dropped without a Yes.
-            i = MsgBox(Fmat + "ファイルが変更されていますが、保存なしでよいですか？", 4, "データ変更の警告")
-            If i <> 6 Then Exit Sub
+            ' Any answer but Yes leaves the program running, so unsaved data is never dropped
+            ' without a Yes.
+            i = MsgBox(Fmat + "ファイルが変更されていますが、保存なしでよいですか？", MsgBoxStyle.YesNo, "データ変更の警告")
+            If i <> MsgBoxResult.Yes Then Exit Sub
         End If
         ' The thermal data is checked separately, so with both sets changed the user must answer
         ' Yes twice before End ends the whole process.
         If KdataChangeH > 0 Then
-            i = MsgBox(Fhst + "ファイルが変更されていますが、保存なしでよいですか？", 4, "データ変更の警告")
-            If i <> 6 Then Exit Sub
+            i = MsgBox(Fhst + "ファイルが変更されていますが、保存なしでよいですか？", MsgBoxStyle.YesNo, "データ変更の警告")
+            If i <> MsgBoxResult.Yes Then Exit Sub
         End If
         End
     End Sub
@@ -204,8 +204,8 @@ Public Class FEM2NLMenu
     Private Sub MenuFile0_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuFile0.Click
         Dim i As Integer
         If KdataChange > 0 Then
-            i = MsgBox(Fmat + "ファイルが変更されていますが、保存なしでよいですか？", 4, "データ変更の警告")
-            If i <> 6 Then Exit Sub
+            i = MsgBox(Fmat + "ファイルが変更されていますが、保存なしでよいですか？", MsgBoxStyle.YesNo, "データ変更の警告")
+            If i <> MsgBoxResult.Yes Then Exit Sub
             ' The flag is cleared as soon as the user accepts the loss. If it were not, the
             ' warning would come back even if the load is then cancelled.
             KdataChange = 0
@@ -272,8 +272,8 @@ Public Class FEM2NLMenu
     Private Sub MenuHFile0_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuHFile0.Click
         Dim i As Integer
         If KdataChangeH > 0 Then
-            i = MsgBox(Fhst + "ファイルが変更されていますが、保存なしでよいですか？", 4, "データ変更の警告")
-            If i <> 6 Then Exit Sub
+            i = MsgBox(Fhst + "ファイルが変更されていますが、保存なしでよいですか？", MsgBoxStyle.YesNo, "データ変更の警告")
+            If i <> MsgBoxResult.Yes Then Exit Sub
             KdataChangeH = 0
         End If
         InOut = 0
@@ -297,11 +297,11 @@ Public Class FEM2NLMenu
             Try
                 FEM2FileU(Fstruct)
             Catch ex As Exception
-                MsgBox("FEM2D構造ファイルを読み込めません！", 0, "ファイルエラー")
+                MsgBox("FEM2D構造ファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー")
                 Exit Sub
             End Try
         Else
-            MsgBox("構造ファイルが見つかりません！", 0, "データエラー")
+            MsgBox("構造ファイルが見つかりません！", MsgBoxStyle.OkOnly, "データエラー")
             Exit Sub
         End If
 

@@ -384,14 +384,14 @@ Module FEM2NLModule
 
 #Region "データ変更の確認"
     '      未保存のデータがあれば保存なしでよいか確認
-    'output  i  7:いいえ（処理中止）
+    'output  i  MsgBoxResult.No:いいえ（処理中止）
     Public Sub DataStoreCheck(ByRef i As Integer)
         If KdataChange > 0 Then
-            i = MsgBox(Fmat + "ファイルが変更されていますが、保存なしでよいですか？", 4, "データ変更の警告")
-            If i = 7 Then Exit Sub
+            i = MsgBox(Fmat + "ファイルが変更されていますが、保存なしでよいですか？", MsgBoxStyle.YesNo, "データ変更の警告")
+            If i = MsgBoxResult.No Then Exit Sub
         End If
         If KdataChangeH > 0 Then
-            i = MsgBox(Fhst + "ファイルが変更されていますが、保存なしでよいですか？", 4, "データ変更の警告")
+            i = MsgBox(Fhst + "ファイルが変更されていますが、保存なしでよいですか？", MsgBoxStyle.YesNo, "データ変更の警告")
         End If
     End Sub
 
@@ -433,7 +433,7 @@ Module FEM2NLModule
             buf = buf & abuf(i) & crlf
         Next
         If kind > 0 Then buf = buf + "データチェックを打切りました！！"
-        MsgBox(buf, 0, "データエラー")
+        MsgBox(buf, MsgBoxStyle.OkOnly, "データエラー")
 
     End Sub
 

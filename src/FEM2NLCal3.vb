@@ -1,7 +1,7 @@
 #Region "要素データやガウスポイントデータの設定後の処理"
 ''' <summary>
 ''' The form runs the whole analysis from its Load event and closes itself at the end. The work
-''' arrays are fields shared by every step, so the steps must run in the order FEM2Cal3_Load sets.
+''' arrays are fields shared by every step, so the steps must run in the order FEM2NLCal3_Load sets.
 ''' </summary>
 Public Class FEM2NLCal3
 #Region "変数"
@@ -244,10 +244,10 @@ Public Class FEM2NLCal3
     'output  none
     Private Sub BForceCalc()
         Dim ADof, APhrase, APhras2 As String
-        Dim i, j, K, N, NE, NP, KL, nl, KP, KE, NUM As Integer
+        Dim i, j, K, N, NE, NP, KL, KP, KE, NUM As Integer
         Dim Qf, SAng, CosA, SinA, F2(2) As Single
         Dim ELoad1(Ndim), ELoad2(Nvar), ELoad3(Nvar) As Single
-        Dim XL1, XL2 As Double
+        Dim th, rnu As Double
         '      拘束条件内容出力
         Select Case Ntype
             Case Is = 3
@@ -290,7 +290,7 @@ Public Class FEM2NLCal3
                     Next
                     ' NUM carries the last material number between calls, so material data are
                     ' reread only on a change.
-                    ElemMatrix3(NE, NUM, XL1, XL2, ELoad2)
+                    ElemMatrix3(NE, NUM, th, rnu, ELoad2)
                     ' ElemMatrix3 fills only the upper triangle; mirroring it makes Ek full for
                     ' the product.
                     For j = 2 To Nvar
@@ -318,7 +318,6 @@ Public Class FEM2NLCal3
             For j = 1 To Ndim
                 '   Jdirect(i,j)=0の場合の処理（方向荷重）
                 If Jdirect(i, j) = 0 Then ELoad1(j) = 0
-                nl = Jdirect(i, j)
                 ADof = ADof & ",  " & Str(ELoad1(j))
             Next
             SwK.WriteLine(ADof)
@@ -354,7 +353,7 @@ Public Class FEM2NLCal3
                                 ELoad2(KE) = Tf(NP + j)
                             Next
                         Next
-                        ElemMatrix3(NE, NUM, XL1, XL2, ELoad2)
+                        ElemMatrix3(NE, NUM, th, rnu, ELoad2)
                         For j = 2 To Nvar
                             For K = 1 To j - 1
                                 Ek(j, K) = Ek(K, j)
@@ -1857,7 +1856,7 @@ Public Class FEM2NLCal3
     ByVal eps As Single)
         Dim k, ip, N As Integer
         Dim txt, APhrase As String
-        Dim DofBeam(3) As Single
+        Dim DofNode(3) As Single
         txt = "" : APhrase = "最大の相当歪み"
         If KindDPL > 0 Then
             SwK.WriteLine("大変形計算を適用")
@@ -1889,18 +1888,18 @@ Public Class FEM2NLCal3
         For k = 1 To Npoint
             ip = Ndim * (Kcomp(k) - 1)
             For N = 1 To Ndim
-                DofBeam(N) = Tf(ip + N)
+                DofNode(N) = Tf(ip + N)
                 ' Tf holds displacements by compressed number. The maximum is taken by absolute
                 ' value but keeps its sign.
-                If Math.Abs(DofBeam(N)) > Math.Abs(DispMax(N)) Then
-                    DispMax(N) = DofBeam(N)
+                If Math.Abs(DofNode(N)) > Math.Abs(DispMax(N)) Then
+                    DispMax(N) = DofNode(N)
                     KDispMax(N) = k
                 End If
             Next
-            txt = Str(k) & ",  " & Str(DofBeam(1)) & _
-            ",  " & Str(DofBeam(2))
+            txt = Str(k) & ",  " & Str(DofNode(1)) & _
+            ",  " & Str(DofNode(2))
             If Ntype = 3 Then
-                txt = txt & ",  " & Str(DofBeam(3))
+                txt = txt & ",  " & Str(DofNode(3))
             End If
             SwK.WriteLine(txt)
         Next
@@ -1927,9 +1926,9 @@ Public Class FEM2NLCal3
         SwK.WriteLine(str1)
         CalcRes = CalcRes & "＜最大値データ＞" & Cr & str2
         CalcRes = CalcRes & Cr & str1
-        Dim ip, iz As Integer  '平板Sxmax用でそのため残す！
-        '      ip、izは平板adopt値調整用
-        Dim adopt, ping As Single  '　　　　〃　　（同上）
+        Dim KSminBack, KSmaxBack As Integer  '平板Sxmax用でそのため残す！
+        '      KSminBack、KSmaxBackは平板裏面値調整用
+        Dim SminBack, SmaxBack As Single  '　　　　〃　　（同上）
         '      DispMax()配列の内容出力
         Select Case Ntype
             Case Is = 3
@@ -1964,19 +1963,19 @@ Public Class FEM2NLCal3
                 APhrase(7) = "σmin" : APhrase(8) = "τmax"
                 APhrase(9) = "σmises" : KM = 9
                 '      板の表裏面の最大、最小応力度
-                adopt = -StMax(6)
+                SminBack = -StMax(6)
                 ' Plate extremes cover both faces. The bottom maximum is −σmin and replaces the
                 ' top σmax when larger, and the minimum is handled the same way.
-                ip = KStMax(6)
-                ping = -StMax(7)
-                iz = KStMax(7)
-                If ping > StMax(6) Then
-                    StMax(6) = ping
-                    KStMax(6) = iz
+                KSminBack = KStMax(6)
+                SmaxBack = -StMax(7)
+                KSmaxBack = KStMax(7)
+                If SmaxBack > StMax(6) Then
+                    StMax(6) = SmaxBack
+                    KStMax(6) = KSmaxBack
                 End If
-                If adopt < StMax(7) Then
-                    StMax(7) = adopt
-                    KStMax(7) = ip
+                If SminBack < StMax(7) Then
+                    StMax(7) = SminBack
+                    KStMax(7) = KSminBack
                 End If
             Case Is = 4
                 APhrase(1) = "σr" : APhrase(2) = "σz" : APhrase(3) = "σθ"
@@ -2622,7 +2621,7 @@ Public Class FEM2NLCal3
     Private Sub StressCalc()
         Dim txt As String = ""
         Dim i, i1, ie, j, k, n, L, NP, NST, MATN, KG, NHH As Integer
-        Dim s0, sx, sz, sxy, sxz, syz As Double
+        Dim sx, sy, sz, sxy, sxz, syz As Double
         Dim th, rnu, ud, A0 As Double
         If Ntype = 2 Then
             k = Nstress + 1
@@ -2718,9 +2717,8 @@ Public Class FEM2NLCal3
                 ie = Kcomp(NP)
                 If Nw(ie) > 0 Then
                     j = Nw(ie)
-                    ' Tp column 1 goes to StressOut2's sx and column 2 to its sy. For plane
-                    ' strain, column 3 is τxy and column 4 σz.
-                    s0 = Tp(ie, 1) / j : sx = Tp(ie, 2) / j
+                    ' For plane strain, Tp column 3 is τxy and column 4 σz.
+                    sx = Tp(ie, 1) / j : sy = Tp(ie, 2) / j
                     If Ntype < 3 Then
                         sxy = Tp(ie, 3) / j
                     ElseIf Ntype = 3 Then
@@ -2730,7 +2728,7 @@ Public Class FEM2NLCal3
                         sz = Tp(ie, 3) / j : sxy = Tp(ie, 4) / j
                     End If
                     If Ntype = 2 Then sz = Tp(ie, 4) / j
-                    StressOut2(NP, sz, s0, sx, sxy, sxz, syz)
+                    StressOut2(NP, sz, sx, sy, sxy, sxz, syz)
                 End If
                 '      自動キャンセルの確認用
                 If i1 < 999 Then
@@ -2922,13 +2920,13 @@ Public Class FEM2NLCal3
 
 #Region "FEM2Dの構造解析終了までの計算"
     '可塑性計算時x,yでの変位等、要素歪み、応力計算を行う
-    Private Sub FEM2Cal3_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FEM2NLCal3_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '       ・初期設定委処理
         '       要素ループ
         '      ・計算結果ファイル表示
         Dim txt, msg As String
         Dim i, IERS, K, KS, KX, KL, KP, NP, NX, IP, IE, NST, NHH, Mb, Mb2, NsubInc As Integer
-        Dim vSub, Seikath, ADOP, kt As Single
+        Dim vSub, Seikath, RateLeft, kt As Single
         Dim th, rnu, ud, ub, NormALL, NormSUB, Norm As Double
         Dim Xax(), Yax() As Single
         Dim g As System.Drawing.Graphics = PictureBox2.CreateGraphics()
@@ -3062,8 +3060,8 @@ Public Class FEM2NLCal3
             ProgressBar1.Value = 100 * Seikath / Fw2
             Tim2X = Now
             vSub = TimeLap(Timst, Tim2X)
-            ADOP = 1 - Fwn2
-            ReqTime(Fwn2, ADOP, vSub)
+            RateLeft = 1 - Fwn2
+            ReqTime(Fwn2, RateLeft, vSub)
             If NKmax > 1 Then
                 NormALL = 0 : NormSUB = 0
                 For K = 1 To Nall

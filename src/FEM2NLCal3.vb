@@ -450,8 +450,6 @@ Public Class FEM2NLCal3
         Dim xs As Single = 0
         Dim ys As Single = 0
         For i = 1 To 8
-            dx1 = XE(i)
-            dy1 = YE(i)
             xs = xs + Shape(i) * XE(i)
             ys = ys + Shape(i) * YE(i)
         Next
@@ -1229,11 +1227,9 @@ Public Class FEM2NLCal3
             Next
         Next
         Dim NG As Integer = 9
-        Dim IST As Integer
-        IST = 1
         ' Stage 1 recomputes Sgaus from Eu. KB starts at 0, so the material data are read for this
         ' element.
-        ElemMatrix(ie, IST, KB, th, rnu, ud)
+        ElemMatrix(ie, 1, KB, th, rnu, ud)
         KB = NumMat(ie)
         rnu = DataMat(KB, 2)
         ' Plate Gauss values are stresses after CoeffMatrix's conversion, and dividing by the
@@ -1554,7 +1550,6 @@ Public Class FEM2NLCal3
         YG(kg) = 0
         TempG(kg) = 0
         TempIG(kg) = 0
-        Dim txt As String
         Dim i As Integer
         Dim dxs As Double = 0
         Dim dys As Double = 0
@@ -1574,11 +1569,9 @@ Public Class FEM2NLCal3
         ' element, and the program ends through End.
         dj = dxs * dyt - dys * dxt
         If dj <= 0 Then
-            txt = "計算実行エラー"
             MsgBox("要素" & LTrim(Str(ie)) & "（ガウス点" & LTrim(Str(kg)) & _
-                "）でヤコビアン面積が負か０になりました。", MsgBoxStyle.OkOnly, txt)
+                "）でヤコビアン面積が負か０になりました。", MsgBoxStyle.OkOnly, "計算実行エラー")
             End
-            Exit Sub
         End If
         ' The inverse Jacobian turns ∂N/∂s and ∂N/∂t into ∂N/∂x and ∂N/∂y.
         Dim c1 As Double = dyt / dj
@@ -1740,8 +1733,7 @@ Public Class FEM2NLCal3
         Next
         rate = 1.2
         i = 0
-        Dim ik As Integer = 1
-        AxisCheck(i, ik, Nelem, rate, XaxisMin, xmax, YaxisMin, ymax, X, Y)
+        AxisCheck(i, 1, Nelem, rate, XaxisMin, xmax, YaxisMin, ymax, X, Y)
         '      x、y座標順それぞれのバンド幅
         For kind = 1 To 2
             ShellSort2(kind, kc, xbuf, ybuf)
@@ -2935,9 +2927,7 @@ Public Class FEM2NLCal3
             (System.Drawing.Color.Black)
         Dim txt2 As String = ""
         Me.Show()
-        Dim Ic As Integer
-        Ic = 0
-        TimCal(Ic, txt2) '初期化処理
+        TimCal(0, txt2) '初期化処理
         Label1.Text = "計算実施中！"
         Label2.Text = "しばらくお待ちください。"
         Label3.Text = ""

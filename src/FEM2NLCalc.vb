@@ -28,8 +28,8 @@ Public Class FEM2NLCalc
         Try
             ' The reader is opened only to test that the file can be opened, and is closed at
             ' once.
-            Dim sw6 As System.IO.StreamReader = New System.IO.StreamReader(Fstruct)
-            sw6.Close()
+            Dim sr As System.IO.StreamReader = New System.IO.StreamReader(Fstruct)
+            sr.Close()
         Catch
             KfileOK = 0
             MsgBox("FEM2Dファイルが開けません！", , "オープンエラー")
@@ -37,8 +37,8 @@ Public Class FEM2NLCalc
         End Try
         '******** Material data file open check *********
         Try
-            Dim sw6 As System.IO.StreamReader = New System.IO.StreamReader(Fmat)
-            sw6.Close()
+            Dim sr As System.IO.StreamReader = New System.IO.StreamReader(Fmat)
+            sr.Close()
         Catch
             KfileOK = 0
             MsgBox("材料ファイルが開けません！", , "オープンエラー")
@@ -85,8 +85,8 @@ Public Class FEM2NLCalc
         If (KindHSt > 0) Then
             Fhst = TextBox3.Text
             Try
-                Dim sw6 As System.IO.StreamReader = New System.IO.StreamReader(Fhst)
-                sw6.Close()
+                Dim sr As System.IO.StreamReader = New System.IO.StreamReader(Fhst)
+                sr.Close()
             Catch
                 KfileOK = 0
                 MsgBox("熱応力条件ファイルが開けません！", , "オープンエラー")
@@ -167,7 +167,6 @@ Public Class FEM2NLCalc
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         Dim fy2 As String
-        Dim AAA As String
         fy2 = ""
         If (Fstruct <> "") Then
             FileName((Fstruct), fy2)
@@ -178,8 +177,7 @@ Public Class FEM2NLCalc
             End If
         End If
         KfileOK = 0
-        AAA = "すべてのファイル(*.*)|*.*|計算結果ファイル(*."
-        SaveFileDialog1.Filter = AAA & "rep)|*.rep"
+        SaveFileDialog1.Filter = "すべてのファイル(*.*)|*.*|計算結果ファイル(*.rep)|*.rep"
         SaveFileDialog1.FilterIndex = 2
         SaveFileDialog1.FileName = Fy
         SaveFileDialog1.CreatePrompt = True

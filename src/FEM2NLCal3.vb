@@ -12,7 +12,7 @@ Public Class FEM2NLCal3
     '   Fw1,Fw2 グローデータ
     '   Idiag  対角項の圧縮保存結果前からのインデックス数配列
     '   KDispMax(i)  iの変位等が最大となる節点番号
-    '   KStMax(i)  iの応力等が最大となる要素番号
+    '   KStMax(i)  iの応力等が最大となる節点番号
     '   Nw  平均応力、歪み計算での節点集中要素数残し
     '   B(i,j)  応力等＝B(i,j)*節点変位
     '   D(i,j)  応力等＝D(i,j)*歪み
